@@ -406,7 +406,7 @@ L0:
         End If
         retCode = SCardConnect(hContext, cbReader.SelectedItem.ToString, SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
         If retCode <> SCARD_S_SUCCESS Then
-            displayOut(1, 0, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
+            displayOut(1, retCode, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
             Exit Sub
         End If
 
@@ -915,7 +915,7 @@ L0:
             End If
             retCode = SCardConnect(hContext, cbReader.SelectedItem.ToString, SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
             If retCode <> SCARD_S_SUCCESS Then
-                displayOut(1, 0, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
+                displayOut(1, retCode, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
                 Exit Sub
             End If
 
