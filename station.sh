@@ -12,6 +12,8 @@ fi
 pgrep -x pcscd >/dev/null || { pcscd; sleep 2; }
 case "$1" in
     test)
+        # The tests put the stand-in tag on the reader and take it off themselves.
+        pkill -f TagStandIn.exe || true
         dotnet test tests ;;
     start)
         dotnet build src -v q -nologo

@@ -41,6 +41,8 @@ Public Class JobTests
 
     <Fact>
     Public Sub ScanWithoutTagShowsConnectFailureAndStaysOpen()
+        ' With a tag, this form would program it and end the test run.
+        Assert.False(CardPresent(), "a tag is on the reader")
         Using form = Open()
             Find(Of TextBox)(form, "BTData").Text = "001F20A1B2C3"
             Application.DoEvents()
@@ -183,7 +185,7 @@ Public Class JobTests
         Dim program = Launch()
         ClickAt(advanced)
         ClickAt(quit)
-        Assert.True(program.WaitForExit(10000))
+        Assert.Equal(0, ExitCode(program))
     End Sub
 
     <Fact>
