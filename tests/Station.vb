@@ -96,11 +96,10 @@ Module Station
         Return station.ExitCode
     End Function
 
+    ' Reading its output waits for xdotool to end, so timeout bounds a search that never finds.
     Public Function Xdo(arguments As String) As String
-        Using xdotool = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim output = xdotool.StandardOutput.ReadToEnd()
-            If Not xdotool.WaitForExit(30000) Then xdotool.Kill()
-            Return output
+        Using xdotool = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return xdotool.StandardOutput.ReadToEnd()
         End Using
     End Function
 
