@@ -35,6 +35,8 @@ Public Class MiFareCardProg
     Dim dwState, dwActProtocol As Long
     Dim ATRVal(256) As Byte
     Dim connActive As Boolean = False
+    ' Set by SendAPDU when a transmit fails or a reply does not end in the 90 00 status.
+    Dim apduFailed As Boolean = False
     ''' <summary>
     ''' Both buffers have indices 0 to 262. RecvLen must not be set above 263.
     ''' </summary>
@@ -44,8 +46,8 @@ Public Class MiFareCardProg
     Public pioRecvRequest As SCARD_IO_REQUEST
 
 
-    Private Declare Function GetTickCount Lib "kernel32" () As Long
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwmilliseconds As Long)
+    Private Declare Function GetTickCount Lib "kernel32" () As UInteger
+    Private Declare Sub Sleep Lib "kernel32" (ByVal dwmilliseconds As UInteger)
 
     '//////////////////////////////////////////////////////////////////////////////////////
 
@@ -68,7 +70,7 @@ Public Class MiFareCardProg
     End Sub
     ' delays for the specified number of msecs
     Sub delay(ByVal msec As Long)
-        Dim dwCount As Single
+        Dim dwCount As Long
         dwCount = GetTickCount()
         ' DoEvents keeps the form responsive during the wait. It also lets other event handlers,
         ' including this form's own, run before delay returns.
@@ -152,7 +154,8 @@ Public Class MiFareCardProg
         Dim ReaderCount As Integer = 255
 
 
-        ' Establish context
+        ' Establish context, releasing the one that Load or an earlier click made
+        retCode = SCardReleaseContext(hContext)
         retCode = SCardEstablishContext(SCARD_SCOPE_USER, CType(0, Integer), CType(0, Integer), hContext)
         If retCode <> SCARD_S_SUCCESS Then
             displayOut(1, retCode, vbNullString)
@@ -184,7 +187,7 @@ Public Class MiFareCardProg
         End If
         ' Protocol receives whichever of T0 or T1 was negotiated, and SendAPDU uses it for every
         ' transmit.
-        retCode = SCardConnect(hContext, cbReader.SelectedItem.ToString, SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
+        retCode = SCardConnect(hContext, Convert.ToString(cbReader.SelectedItem), SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
         If retCode <> SCARD_S_SUCCESS Then
             Exit Sub
         End If
@@ -260,7 +263,8 @@ Public Class MiFareCardProg
         ' SCardTransmit has replaced RecvLen with the count received. Callers set it again before
         ' each command that expects a different size.
         If retCode <> SCARD_S_SUCCESS Then
-            displayOut(2, retCode, vbNullString)
+            displayOut(1, retCode, vbNullString)
+            apduFailed = True
             Return retCode
         End If
         sendPrint = ""
@@ -268,6 +272,7 @@ Public Class MiFareCardProg
             sendPrint = sendPrint & Microsoft.VisualBasic.Right("00" & Hex(RecvBuff(indx)), 2) & " "
         Next indx
         displayOut(3, 0, sendPrint)
+        If Not sendPrint.EndsWith("90 00 ") Then apduFailed = True
 
         ' check and store sub-level status
         If SendBuff(3) = &HC Then
@@ -404,7 +409,7 @@ L0:
         If connActive Then
             retCode = SCardDisconnect(hCard, SCARD_UNPOWER_CARD)
         End If
-        retCode = SCardConnect(hContext, cbReader.SelectedItem.ToString, SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
+        retCode = SCardConnect(hContext, Convert.ToString(cbReader.SelectedItem), SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
         If retCode <> SCARD_S_SUCCESS Then
             displayOut(1, retCode, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
             Exit Sub
@@ -435,9 +440,9 @@ L0:
         SendLen = 9
         ' A write returns only the two status bytes.
         RecvLen = 2
-        ' Only the length is checked here. Each pair must also be two hex digits, or the
-        ' conversion at page 0F throws after pages 04 to 0E are already written.
-        If Len(BTData.Text) <> 12 Then
+        ' Each pair must be two hex digits, or the conversion at page 0F would throw after pages
+        ' 04 to 0E are already written, so the address is checked before any write.
+        If Len(BTData.Text) <> 12 OrElse BTData.Text Like "*[!0-9A-Fa-f]*" Then
             MessageBox.Show("please Input Correct BT Address:XXXXXXXXXXXX")
             BTData.Text = ""
             BTData.Select()
@@ -445,6 +450,7 @@ L0:
             Exit Sub
         End If
         Call ClearBuffers()
+        apduFailed = False
         ' display the write APDU
         Dim sendPrint As String = ""
 
@@ -716,7 +722,7 @@ L0:
         For intI = RecvLen - 2 To (RecvLen - 1)
             sendPrint = sendPrint & Microsoft.VisualBasic.Right("00" & Hex(RecvBuff(intI)), 2) & " "
         Next intI
-        If sendPrint.Trim = "90 00" Then
+        If sendPrint.Trim = "90 00" And Not apduFailed Then
             Call GetBtaddress()
             BTData.Text = ""
             Dim btaddress1, btaddress2, btaddress3, btaddress4, btaddress5, btaddress6 As String
@@ -794,8 +800,8 @@ L0:
                 retCode = SCardDisconnect(hCard, SCARD_UNPOWER_CARD)
             End If
         Else
-            ' A status other than 90 00 on the last write counts as a fail without reading the
-            ' address back.
+            ' A failed write, or a status other than 90 00 on any write, counts as a fail without
+            ' reading the address back.
             displayOut(2, 0, "")
             RichTextBox1.Text = "FAIL"
             RichTextBox1.ForeColor = Color.Red
@@ -913,7 +919,7 @@ L0:
             If connActive Then
                 retCode = SCardDisconnect(hCard, SCARD_UNPOWER_CARD)
             End If
-            retCode = SCardConnect(hContext, cbReader.SelectedItem.ToString, SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
+            retCode = SCardConnect(hContext, Convert.ToString(cbReader.SelectedItem), SCARD_SHARE_SHARED, SCARD_PROTOCOL_T0 Or SCARD_PROTOCOL_T1, hCard, Protocol)
             If retCode <> SCARD_S_SUCCESS Then
                 displayOut(1, retCode, "Fail to connect with NFC tag, please plase tag on read and press ENTER again ")
                 Exit Sub
@@ -937,7 +943,7 @@ L0:
 
             SendLen = 9
             RecvLen = 2
-            If Len(BTData.Text) <> 12 Then
+            If Len(BTData.Text) <> 12 OrElse BTData.Text Like "*[!0-9A-Fa-f]*" Then
                 MessageBox.Show("please Input Correct BT Address:XXXXXXXXXXXX")
                 BTData.Text = ""
                 BTData.Select()
@@ -945,6 +951,7 @@ L0:
                 Exit Sub
             End If
             Call ClearBuffers()
+            apduFailed = False
             ' display the write APDU
             Dim sendPrint As String = ""
 
@@ -1205,7 +1212,7 @@ L0:
             For intI = RecvLen - 2 To (RecvLen - 1)
                 sendPrint = sendPrint & Microsoft.VisualBasic.Right("00" & Hex(RecvBuff(intI)), 2) & " "
             Next intI
-            If sendPrint.Trim = "90 00" Then
+            If sendPrint.Trim = "90 00" And Not apduFailed Then
                 Call GetBtaddress()
                 BTData.Text = ""
                 Dim btaddress1, btaddress2, btaddress3, btaddress4, btaddress5, btaddress6 As String

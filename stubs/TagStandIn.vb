@@ -7,14 +7,16 @@
 ''' </summary>
 Module TagStandIn
     ' Pages 00 to 2C, or as many pages as the first argument says, so that a test can make a write
-    ' fail at the end of the memory.
+    ' fail at the end of the memory. A second argument names a locked page, whose writes fail.
     Dim PageCount As Integer = &H2D
+    Dim LockedPage As Integer = -1
     Dim Memory() As Byte
     ' The PC/SC part 3 ATR of a contactless storage card.
     ReadOnly Atr As Byte() = {&H3B, &H8F, &H80, &H1, &H80, &H4F, &HC, &HA0, &H0, &H0, &H3, &H6, &H3, &H0, &H3, &H0, &H0, &H0, &H0, &H68}
 
     Sub Main(args As String())
         If args.Length > 0 Then PageCount = CInt(args(0))
+        If args.Length > 1 Then LockedPage = CInt(args(1))
         ReDim Memory(PageCount * 4 - 1)
         Using client As New TcpClient("localhost", 35963)
             Dim stream = client.GetStream()
@@ -45,6 +47,7 @@ Module TagStandIn
             Return reply
         ElseIf apdu(1) = &HD6 AndAlso apdu(4) = 4 AndAlso apdu.Length = 9 Then
             If apdu(3) >= PageCount Then Return {&H6A, &H82}
+            If apdu(3) = LockedPage Then Return {&H63, &H0}
             Array.Copy(apdu, 5, Memory, start, 4)
             Return {&H90, &H0}
         End If

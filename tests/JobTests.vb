@@ -69,11 +69,12 @@ Public Class JobTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub ProgramButtonRefusesAddressOfWrongLength()
+    <Theory>
+    <InlineData("001F20A1B2")>
+    <InlineData("001F20A1B2CG")>
+    Public Sub AddressThatIsNotTwelveHexDigitsIsRefusedBeforeAnyWrite(address As String)
         Using tag As New Tag(), form = Open()
             Dim field = Find(Of TextBox)(form, "BTData")
-            field.Text = "001F20A1B2"
             Dim shown As String = Nothing
             Using timer As New System.Windows.Forms.Timer() With {.Interval = 200}
                 AddHandler timer.Tick, Sub()
@@ -83,10 +84,13 @@ Public Class JobTests
                                            box.Close()
                                        End Sub
                 timer.Start()
+                ' Twelve characters already start the scan handler, as a scanner's would.
+                field.Text = address
                 Click(form, "BTN_start")
             End Using
             Assert.Contains("please Input Correct BT Address:XXXXXXXXXXXX", shown)
             Assert.Equal("", field.Text)
+            Assert.Equal("00 00 00 00", Page(ReadTag(), 4))
         End Using
     End Sub
 
@@ -209,10 +213,13 @@ Public Class JobTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub FailedLastWriteFailsWithoutReadBack()
-        ' A tag of pages 00 to 1A refuses the last write, to page 1B.
-        Using New Tag("27")
+    ' A tag of pages 00 to 1A refuses the last write, to page 1B; one with page 08 locked refuses
+    ' an earlier write.
+    <Theory>
+    <InlineData("27")>
+    <InlineData("45 8")>
+    Public Sub FailedWriteFailsWithoutReadBack(tagArguments As String)
+        Using New Tag(tagArguments)
             Dim program = Launch()
             Xdo("type --delay 50 001F20A1B2C3")
             Assert.Equal(3, ExitCode(program))

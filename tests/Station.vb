@@ -148,8 +148,8 @@ Public Class Tag
     Implements IDisposable
     ReadOnly standIn As Process
 
-    Public Sub New(Optional pages As String = "")
-        standIn = Run("mono", ("""" & Path.Combine(AppDir, "TagStandIn.exe") & """ " & pages).Trim())
+    Public Sub New(Optional arguments As String = "")
+        standIn = Run("mono", ("""" & Path.Combine(AppDir, "TagStandIn.exe") & """ " & arguments).Trim())
         WaitUntil(AddressOf CardPresent)
     End Sub
 
