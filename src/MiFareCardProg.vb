@@ -156,7 +156,7 @@ Public Class MiFareCardProg
 
         ' Establish context, releasing the one that Load or an earlier click made
         retCode = SCardReleaseContext(hContext)
-        retCode = SCardEstablishContext(SCARD_SCOPE_USER, CType(0, Integer), CType(0, Integer), hContext)
+        retCode = SCardEstablishContext(SCARD_SCOPE_USER, 0, 0, hContext)
         If retCode <> SCARD_S_SUCCESS Then
             displayOut(1, retCode, vbNullString)
             Exit Sub
@@ -219,7 +219,7 @@ Public Class MiFareCardProg
 
 
         ' Establish context
-        retCode = SCardEstablishContext(SCARD_SCOPE_USER, CType(0, Integer), CType(0, Integer), hContext)
+        retCode = SCardEstablishContext(SCARD_SCOPE_USER, 0, 0, hContext)
         If retCode <> SCARD_S_SUCCESS Then
             displayOut(1, retCode, vbNullString)
             Exit Sub
