@@ -20,7 +20,7 @@ Public Class MiFareCardProg
 
     Dim loopcontrol As Boolean
 
-    Dim BTbtye As String
+    Dim BTbyte As String
 
     Dim retCode As Integer
     Dim Protocol As Integer
@@ -421,7 +421,7 @@ L0:
 
         ' This local hides the field of the same name. The "&H" strings are turned into bytes when
         ' assigned to SendBuff.
-        Dim BTbtye As String = "&H42"
+        Dim BTbyte As String = "&H42"
         Dim BTtype1, BTtype2, BTtype3 As String
         BTtype3 = "&H1F"
         BTtype2 = "&H1F"
@@ -472,7 +472,7 @@ L0:
         '   Encode to hex from ASCII and write to the specified block location
         SendBuff(5) = &H44
         SendBuff(6) = &H3
-        SendBuff(7) = BTbtye
+        SendBuff(7) = BTbyte
         SendBuff(8) = &HD2
         retCode = SendAPDU()
 
@@ -912,7 +912,7 @@ L0:
         ' character arrives, without Enter or the button. Clearing BTData.Text below raises this
         ' event again with length 0, which does nothing.
         If BTData.Text.Length > 11 Then
-            Dim BTbtye, BTtype1, BTtype2, BTtype3 As String
+            Dim BTbyte, BTtype1, BTtype2, BTtype3 As String
             mMsg.Text = ""
             RichTextBox1.Text = "Testing ..."
             RichTextBox1.ForeColor = Color.Blue
@@ -929,7 +929,7 @@ L0:
             connActive = True
             gbBinOps.Enabled = True
 
-            BTbtye = "&H42"
+            BTbyte = "&H42"
             BTtype3 = "&H1F"
             BTtype2 = "&H1F"
             BTtype1 = "&H16"
@@ -971,7 +971,7 @@ L0:
             '   Encode to hex from ASCII and write to the specified block location
             SendBuff(5) = &H44
             SendBuff(6) = &H3
-            SendBuff(7) = BTbtye
+            SendBuff(7) = BTbyte
             SendBuff(8) = &HD2
             retCode = SendAPDU()
 
